@@ -1,0 +1,48 @@
+Imports System
+Imports System.IO
+Imports System.Reflection
+Imports System.Runtime.InteropServices
+
+<ClassInterface(ClassInterfaceType.None)> _
+Public Class Sounds
+
+    Private Declare Function PlaySound Lib "winmm.dll" Alias "PlaySound" _
+   (ByVal data As Byte(), ByVal hMod As IntPtr, ByVal hwFlags As Integer) As Integer
+    ''' <summary>
+    ''' SND_MEMORY makes PlaySound read the wave bytes from data; SND_ASYNC returns before
+    ''' playback ends.
+    ''' </summary>
+    Private Const SND_ASYNC As Integer = &H1
+    Private Const SND_MEMORY As Integer = &H4
+
+    Private Shared m_silent As Boolean = False
+
+    Public Shared Property Silent() As Boolean
+        Get
+            Return m_silent
+        End Get
+
+        Set(ByVal value As Boolean)
+            m_silent = value
+        End Set
+    End Property
+
+    Public Shared Sub Click()
+        ' Silent is shared, so it mutes every caller.
+        If m_silent Then Exit Sub
+        Dim data As Byte()
+        Dim strm As Stream
+
+        ' The resource is looked up by the namespace of Sounds plus "clickerx.wav", so the
+        ' file must stay embedded under that name.
+        strm = Assembly.GetExecutingAssembly.GetManifestResourceStream(GetType(Sounds), "clickerx.wav")
+
+        ReDim data(CType(strm.Length, Integer))
+        strm.Read(data, 0, Int(CType(strm.Length, Integer)))
+
+        'play the sound here
+        PlaySound(data, Nothing, SND_MEMORY Or SND_ASYNC)
+
+    End Sub
+
+End Class

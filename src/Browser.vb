@@ -1203,7 +1203,7 @@ Public Class Browser
                 Me.expLV.View = ExpListView.SmallIcon
             ElseIf styleStr = "Thumbnail" Then
                 Me.expLV.View = ExpListView.Thumbnail
-            ElseIf styleStr = "Tiles" Then
+            ElseIf styleStr = "Tile" Then
 
                 Me.expLV.View = ExpListView.Tile
             End If
@@ -1359,7 +1359,7 @@ Public Class Browser
                 Me.expLV.View = ExpListView.SmallIcon
             ElseIf styleStr = "Thumbnail" Then
                 Me.expLV.View = ExpListView.Thumbnail
-            ElseIf styleStr = "Tiles" Then
+            ElseIf styleStr = "Tile" Then
                 Me.expLV.View = ExpListView.Tile
             End If
 

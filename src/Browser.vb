@@ -1110,9 +1110,10 @@ Public Class Browser
 
         'save info for each column: display index, column type and width
         Dim subKey As Microsoft.Win32.RegistryKey = regKey.CreateSubKey("Columns")
-        If Me.expLV.Columns.Count > 0 Then
+        If Me.expLV.columnContextMenu.Items.Count > 0 Then
             Dim col As ExpListColumn
-            For Each col In Me.expLV.Columns
+            For Each item As ToolStripItem In Me.expLV.columnContextMenu.Items
+                col = CType(item.Tag, ExpListColumn)
                 ' Each column is stored as a multi-string value {DisplayIndex, ColumnType,
                 ' Width}, named after the column, so loading matches columns by name rather
                 ' than by order. CStr turns the enum into its number. CreateSubKey needs
@@ -1517,7 +1518,7 @@ Public Class Browser
 
         ' This calls expCB directly, so unlike the two-argument overload it leaves the back
         ' and forward lists as they are.
-        Me.expCB.BuildCombo(rootItem, True)
+        Return Me.expCB.BuildCombo(rootItem, True)
 
     End Function
 
@@ -1532,7 +1533,7 @@ Public Class Browser
 
         ' After a rebuild the old ExpComboItem objects are no longer in the combo, so history
         ' is reset and the buttons updated to match.
-        Me.expCB.BuildCombo(rootItem, sort)
+        BuildCombo = Me.expCB.BuildCombo(rootItem, sort)
 
         m_backList = New ArrayList
         m_fowardList = New ArrayList

@@ -37,9 +37,9 @@ Friend Class ExpListComparer : Implements System.Collections.IComparer
     If strX = strY Then
       Return 0
     ElseIf (strX = "") And Not (strY = "") Then
-      Return If(m_sortOrder = SortOrder.Ascending, 1, -1)
+      Return 1
     ElseIf (strY = "") And Not (strX = "") Then
-      Return If(Me.m_sortOrder = SortOrder.Ascending, -1, 1)
+      Return -1
     End If
 
     ' When not grouped, folders come before files in ascending order and after them in descending

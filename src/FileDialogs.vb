@@ -96,13 +96,17 @@ Public MustInherit Class FileDialogBase
         Using dialog As New FileDialog
             dialog.Type = m_type
             dialog.Filter = m_filter
-            dialog.SelectedFilterIndex = m_filterIndex
+            If m_filter <> "" Then dialog.SelectedFilterIndex = m_filterIndex
             dialog.FileName = m_fileName
             dialog.ShowHiddenFiles = m_showHidden
             dialog.RootDirectory = m_root
             dialog.StartUpDirectory = m_startUp
             dialog.SaveDialogState = m_saveState
             HandOn(dialog)
+            ' Mono closes a modal form as soon as a button sets its DialogResult, before the
+            ' dialog's OK handler can veto the close, so OK sets it after that handler.
+            dialog.btnOK.DialogResult = DialogResult.None
+            AddHandler dialog.btnOK.Click, Sub() dialog.DialogResult = DialogResult.OK
 
             Dim keyName As String = "Software\ExplorerControls\" & Me.GetType().Name
             If dialog.SaveDialogState Then

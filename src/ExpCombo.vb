@@ -163,6 +163,8 @@ Public Class ExpCombo
             listed = Find(item.Path)
         Loop
 
+        ' Nothing is selected while the list changes, so no other folder is shown on the way.
+        SelectedIndex = -1
         ' Folders put in for an earlier selection go, except the ancestors of the new one.
         If m_style = ExpComboStyle.CurrentFolder Then
             For Each old As ExpComboItem In m_inserted.ToArray()

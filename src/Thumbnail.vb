@@ -12,7 +12,7 @@ Public Class Thumbnail
     ''' anything else. The file is closed again before this returns.
     ''' </summary>
     Public Shared Function ExtractThumbNail(ByVal item As CShItem) As Image
-        If item.IsFolder Then Return Nothing
+        If item.IsFolder OrElse Not IsImageFile(item.Path) Then Return Nothing
         Try
             Using stream As New FileStream(item.Path, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                 Using picture As Image = Image.FromStream(stream)
@@ -23,6 +23,17 @@ Public Class Thumbnail
         Catch ex As Exception
             Return Nothing
         End Try
+    End Function
+
+    ''' <summary>
+    ''' Whether one of System.Drawing's decoders claims the file's extension.
+    ''' </summary>
+    Private Shared Function IsImageFile(ByVal path As String) As Boolean
+        Dim extension As String = "*" & System.IO.Path.GetExtension(path).ToUpper
+        For Each codec As Imaging.ImageCodecInfo In Imaging.ImageCodecInfo.GetImageDecoders()
+            If Array.IndexOf(codec.FilenameExtension.ToUpper.Split(";"c), extension) >= 0 Then Return True
+        Next
+        Return False
     End Function
 
 End Class

@@ -58,6 +58,8 @@ Public Class ShellTests
             Assert.Equal(New Size(96, 48), thumbnail.Size)
             File.Delete(tree.Item("picture.png"))
             Assert.Null(ExplorerControls.Thumbnail.ExtractThumbNail(CShItem.GetCShItem(tree.Item("a.txt"))))
+            File.Copy(tree.Item("a.txt"), tree.Item("text.png"))
+            Assert.Null(ExplorerControls.Thumbnail.ExtractThumbNail(CShItem.GetCShItem(tree.Item("text.png"))))
 
             File.WriteAllText(tree.Item("c.txt"), "c")
             Dim text As Integer = SystemImageListManager.GetIconIndex(CShItem.GetCShItem(tree.Item("a.txt")), False, False)

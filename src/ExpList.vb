@@ -621,12 +621,13 @@ Public Class ExpList
     End Sub
 
     ''' <summary>
-    ''' Sorts by the sort column while it is shown, then makes the groups again.
+    ''' Sorts by the sort column while it is shown, with its own ExpListItemSorter where it has one,
+    ''' then makes the groups again.
     ''' </summary>
     Private Sub SortItems()
         BeginUpdate()
         If Not IsNothing(m_sortColumn) AndAlso Columns.Contains(m_sortColumn) Then
-            ListViewItemSorter = New ExpListComparer(m_sortColumn, m_sortOrder, IsMyComputer, m_grouped)
+            ListViewItemSorter = If(m_sortColumn.ExpListItemSorter, New ExpListComparer(m_sortColumn, m_sortOrder, IsMyComputer, m_grouped))
             Sort()
             ListViewItemSorter = Nothing
         End If

@@ -124,6 +124,9 @@ Public Class ListTests
             Assert.Same(browser.Columns(3), browser.SortColumn)
             browser.RefreshBrowser()
             Assert.Equal({"c.dat", "b.log", ".hidden", "picture.png", "a.txt"}, tree.Texts().Skip(2))
+            browser.Columns(3).ExpListItemSorter = Comparer(Of Object).Create(Function(x, y) CType(y, ListViewItem).Text.Length - CType(x, ListViewItem).Text.Length)
+            browser.SortByColumn(browser.Columns(3), SortOrder.Ascending)
+            Assert.Equal("picture.png", tree.Texts()(0))
         End Using
     End Sub
 

@@ -27,7 +27,8 @@ Public Class ExpCombo
 #Region "Properties"
 
     ''' <summary>
-    ''' Setting it rebuilds the list around that folder and sets StartUpDirectory back to None.
+    ''' Setting it rebuilds the list around that folder, with nothing selected, and sets
+    ''' StartUpDirectory back to None.
     ''' </summary>
     <DefaultValue(GetType(ExpTree.StartDir), "None")> _
     Public Property RootDirectory() As ExpTree.StartDir
@@ -38,7 +39,7 @@ Public Class ExpCombo
             m_root = value
             m_startUp = ExpTree.StartDir.None
             Items.Clear()
-            If IsHandleCreated Then SelectFolder(m_startUp)
+            If IsHandleCreated Then EnsureBuilt()
         End Set
     End Property
 

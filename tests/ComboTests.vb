@@ -33,10 +33,29 @@ Public Class ComboTests
 
             Assert.False(browser.SelectFolder(tree.Item("missing")))
             Assert.False(browser.SelectFolder(tree.Item("a.txt")))
+            browser.StartUpDirectory = ExpTree.StartDir.MyComputer
             browser.RootDirectory = ExpTree.StartDir.MyDocuments
             Assert.Equal(ExpTree.StartDir.None, browser.StartUpDirectory)
-            Assert.Equal(CShItem.GetCShItem(ShellDll.CSIDL.MYDOCUMENTS).Path, browser.SelectedComboItem.CShItem.Path)
+            Assert.Equal(-1, browser.SelectedComboIndex)
+            Assert.Equal(CShItem.GetCShItem(ShellDll.CSIDL.MYDOCUMENTS).Path, Paths(browser)(0))
             Assert.False(browser.SelectFolder(tree.Root))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BuildComboListsTheSortedSubFolders()
+        Using tree As New TestTree
+            Directory.CreateDirectory(tree.Item(".secret"))
+            Directory.CreateDirectory(tree.Item("Alpha"))
+            Dim browser As Browser = tree.ShowBrowser()
+            browser.ShowHiddenFiles = False
+            Assert.True(browser.BuildCombo(CShItem.GetCShItem(tree.Root)))
+            Assert.Equal({tree.Root, tree.Item("Alpha"), tree.Item("other"), tree.Item("sub")}, Paths(browser))
+            Assert.Equal(-1, browser.SelectedComboIndex)
+            browser.ShowHiddenFiles = True
+            Assert.True(browser.BuildCombo(CShItem.GetCShItem(tree.Root), False))
+            Assert.Contains(tree.Item(".secret"), Paths(browser))
+            Assert.False(browser.BuildCombo(CShItem.GetCShItem(tree.Item("a.txt"))))
         End Using
     End Sub
 

@@ -834,8 +834,9 @@ Public Class ExpList
     ''' </summary>
     Protected Overrides Sub WndProc(ByRef m As Message)
         If m.Msg = WM_CONTEXTMENU Then
-            Dim lParam As Integer = m.LParam.ToInt32()
-            Dim screenPoint As New Point(CShort(lParam And &HFFFF), CShort((lParam >> 16) And &HFFFF))
+            ' x and y are signed 16-bit words, negative left of or above the main screen.
+            Dim lParam As Long = m.LParam.ToInt64()
+            Dim screenPoint As New Point(CInt(lParam And &HFFFF) << 16 >> 16, CInt((lParam >> 16) And &HFFFF) << 16 >> 16)
             If MyBase.View = Windows.Forms.View.Details AndAlso PointToClient(screenPoint).Y < HeaderHeight Then
                 If m_allowColumnChanges Then columnContextMenu.Show(screenPoint)
                 Exit Sub

@@ -591,7 +591,7 @@ Friend Class FileDialog
 
 			If m_append Then
 				'Add the extension unless it was specifically typed in
-				If m_fileName.LastIndexOf("."c) = -1 And Not IsNothing(cbFilter.SelectedValue) Then
+				If txtFileName.Text.LastIndexOf("."c) = -1 And Not IsNothing(cbFilter.SelectedValue) Then
 					Dim S As String = cbFilter.SelectedValue.ToString
 					S = S.Substring(S.LastIndexOf("."c) + 1).Trim
 					If S <> "*" Then m_fileName &= "." & S

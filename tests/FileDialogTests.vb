@@ -158,6 +158,13 @@ Public Class FileDialogTests
             Assert.Equal(DialogResult.OK, Run(box, Sub(d) Enter(Home(d), "new")))
             Assert.Equal(tree.Item(If(append, "new.txt", "new")), box.FileName)
         Next
+        Directory.CreateDirectory(tree.Item("home.user", "alpha"))
+        Dim dotted As New SaveFileDialog With {.SaveDialogState = False, .Filter = "Text|*.txt|All|*"}
+        Assert.Equal(DialogResult.OK, Run(dotted, Sub(d)
+                                                      Assert.True(d.browser.SelectFolder(tree.Item("home.user", "alpha")))
+                                                      Enter(d, "draft")
+                                                  End Sub))
+        Assert.Equal(tree.Item("home.user", "alpha", "draft.txt"), dotted.FileName)
     End Sub
 
     <Fact>

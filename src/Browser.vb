@@ -1121,6 +1121,7 @@ Public Class Browser
                 subKey.SetValue(col.Name, New String() {CStr(col.DisplayIndex), CStr(col.ColumnType), CStr(col.Width)})
             Next
         End If
+        subKey.Close()
 
         'save the width and height properties
         regKey.SetValue("Width", Me.Width)
@@ -1408,6 +1409,7 @@ Public Class Browser
                 End If
 
             Next
+            subKey.Close()
             For i = 0 To keys.Count - 1
                 CType(keys.Item(CObj(i)), ExpListColumn).Visible = True
             Next
@@ -1567,7 +1569,7 @@ Public Class Browser
             m_navigate = True
             If Me.expCB.Items.Contains(item) Then
                 Me.expCB.SelectedItem = item
-                m_fowardList.Remove(item)
+                m_fowardList.RemoveAt(m_fowardList.Count - 1)
                 ' The item is added to the back list here, not in the selection handler,
                 ' because m_navigate stops the handler from recording it.
                 m_backList.Add(item)
@@ -1602,7 +1604,7 @@ Public Class Browser
                 Me.expCB.SelectedItem = backitem
                 ' Only the current entry is moved. The target stays as the new last entry of
                 ' the back list and so becomes the current folder.
-                m_backList.Remove(item)
+                m_backList.RemoveAt(m_backList.Count - 1)
                 m_fowardList.Add(item)
             Else
                 ' If the previous folder is no longer among the combo items, the whole back

@@ -254,7 +254,8 @@ Public Class ExpListColumn
     End If
     If show Then
       ' Add appends the column at the end, so a column that is shown again does not return to its
-      ' earlier position.
+      ' earlier position. Showing a column that is already in the list does nothing.
+      If m_expList.Columns.IndexOf(Me) > -1 Then Exit Sub
       m_expList.Columns.Add(Me)
       OnColumnAdded(New System.EventArgs)
     Else

@@ -30,6 +30,7 @@ Public Class ExpListItem
       ' extracts it again.
       ImageIndex = SystemImageListManager.GetIconIndex(m_item, False, False)
       m_thumbnail = Nothing
+      noThumbnail = False
     End Set
   End Property
   Dim m_item As CShItem

@@ -148,7 +148,7 @@ Friend Class FileDialog
 		Set(ByVal Value As Boolean)
 			browser.ShowHiddenFiles = Value
 
-			If Value Then Return
+			If Value Then btnRecent.Enabled = True : Return
 
 			' When hidden files are not shown, Recent is disabled if its folder or any parent
 			' folder is hidden.
@@ -299,8 +299,11 @@ Friend Class FileDialog
 	Private Sub SetFilter()
 		If m_filter = "" Then Exit Sub
 
-		dsFilter.Tables.Add(dtFilter)
-		dtFilter.Columns.AddRange(New System.Data.DataColumn() {dcDisplay, dcValue})
+		If dsFilter.Tables.Count = 0 Then
+			dsFilter.Tables.Add(dtFilter)
+			dtFilter.Columns.AddRange(New System.Data.DataColumn() {dcDisplay, dcValue})
+		End If
+		dtFilter.Rows.Clear()
 
 		Dim filters() As String = m_filter.Split("|"c)
 
@@ -524,6 +527,7 @@ Friend Class FileDialog
 						If lvi.Text = s(i).Trim Then
 							If lvi.CShItem.IsFolder Then
 								txtFileName.Text = ""
+								m_cancel = True : Exit Sub
 							Else
 								m_selectedItem = lvi.CShItem
 								' Paths containing '/' are treated as URLs and decoded before
@@ -554,6 +558,7 @@ Friend Class FileDialog
 
 						If shItem.IsFolder Then
 							txtFileName.Text = ""
+							m_cancel = True : Exit Sub
 						Else
 							m_selectedItem = shItem
 							If shItem.Path.IndexOf("/"c) > -1 Then

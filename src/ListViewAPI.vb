@@ -137,9 +137,9 @@ Module ListViewAPI
     Friend state As Integer
     Friend stateMask As Integer
     <MarshalAs(UnmanagedType.LPWStr)> Friend pszText As String
-    Friend cchTextMax As String
+    Friend cchTextMax As Integer
     Friend iImage As Integer
-    Friend lParam As Integer
+    Friend lParam As IntPtr
     Friend iIndent As Integer
     Friend iGroupId As Integer
     Friend cColumns As Integer

@@ -7,7 +7,7 @@ Imports System.Runtime.InteropServices
 Public Class Sounds
 
     Private Declare Function PlaySound Lib "winmm.dll" Alias "PlaySound" _
-   (ByVal data As Byte(), ByVal hMod As IntPtr, ByVal hwFlags As Integer) As Integer
+   (ByVal data As IntPtr, ByVal hMod As IntPtr, ByVal hwFlags As Integer) As Integer
     ''' <summary>
     ''' SND_MEMORY makes PlaySound read the wave bytes from data; SND_ASYNC returns before
     ''' playback ends.
@@ -16,6 +16,7 @@ Public Class Sounds
     Private Const SND_MEMORY As Integer = &H4
 
     Private Shared m_silent As Boolean = False
+    Private Shared m_playing As GCHandle
 
     Public Shared Property Silent() As Boolean
         Get
@@ -39,9 +40,15 @@ Public Class Sounds
 
         ReDim data(CType(strm.Length, Integer))
         strm.Read(data, 0, Int(CType(strm.Length, Integer)))
+        strm.Close()
 
         'play the sound here
-        PlaySound(data, Nothing, SND_MEMORY Or SND_ASYNC)
+        ' Playback goes on after PlaySound returns, so the bytes stay pinned until the next
+        ' click has replaced them.
+        Dim played As GCHandle = m_playing
+        m_playing = GCHandle.Alloc(data, GCHandleType.Pinned)
+        PlaySound(m_playing.AddrOfPinnedObject, Nothing, SND_MEMORY Or SND_ASYNC)
+        If played.IsAllocated Then played.Free()
 
     End Sub
 

@@ -85,6 +85,19 @@ Public Class ComboTests
             browser.Back()
             Assert.Equal(tree.Item("other"), browser.SelectedComboItem.CShItem.Path)
             Assert.False(browser.btnBack.Enabled)
+
+            ' Folders visited twice, both staying in the combo: each step moves the last visit,
+            ' not the first.
+            browser.BuildCombo(CShItem.GetCShItem(tree.Root))
+            For Each folder As String In {"other", "sub", "other", "sub"}
+                browser.SelectFolder(tree.Item(folder))
+            Next
+            browser.Back()
+            browser.Back()
+            browser.Back()
+            browser.Foward()
+            browser.Foward()
+            Assert.Equal(tree.Item("other"), browser.SelectedComboItem.CShItem.Path)
         End Using
     End Sub
 

@@ -123,6 +123,23 @@ Public Class FileDialogTests
     End Sub
 
     <Fact>
+    Public Sub ATypedFolderNameKeepsTheDialogUp()
+        For Each multiselect As Boolean In {False, True}
+            Dim stays As Boolean = False
+            Dim box As New OpenFileDialog With {.SaveDialogState = False, .Multiselect = multiselect}
+            Assert.Equal(DialogResult.Cancel, Run(box, Sub(d)
+                                                           Home(d).txtFileName.Text = If(multiselect, "a.txt; sub", "sub")
+                                                           d.btnOK.PerformClick()
+                                                       End Sub, _
+                                                       Sub(d)
+                                                           stays = True
+                                                           d.btnCancel.PerformClick()
+                                                       End Sub))
+            Assert.True(stays)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub ATypedFolderPathOpensThatFolder()
         Dim folder As String = Nothing
         Dim listed As String() = Nothing
@@ -149,6 +166,12 @@ Public Class FileDialogTests
                  End Sub)
         Assert.Equal({"a.txt", "other", "sub"}, text)
         Assert.Equal({"a.txt", "b.log", "other", "picture.png", "sub"}, all)
+
+        Using dialog As New FileDialog
+            dialog.Filter = "Text|*.txt"
+            dialog.Filter = "Text|*.txt|All|*"
+            Assert.Equal(2, dialog.cbFilter.Items.Count)
+        End Using
     End Sub
 
     <Fact>

@@ -87,6 +87,8 @@ Public Class ListTests
             Assert.True(path.Checked)
             Assert.Equal("Path", browser.Columns(3).Name)
             Assert.Equal(tree.Item("a.txt"), tree.ListItem("a.txt").SubItems(3).Text)
+            CType(path.Tag, ExpListColumn).Visible = True
+            Assert.Equal(4, browser.Columns.Count)
         End Using
     End Sub
 

@@ -56,6 +56,10 @@ Public Class ShellTests
         Using tree As New TestTree
             Dim thumbnail As Image = ExplorerControls.Thumbnail.ExtractThumbNail(CShItem.GetCShItem(tree.Item("picture.png")))
             Assert.Equal(New Size(96, 48), thumbnail.Size)
+            Dim item As New ExpListItem(CShItem.GetCShItem(tree.Item("a.txt")))
+            Assert.Null(item.Thumbnail)
+            item.CShItem = CShItem.GetCShItem(tree.Item("picture.png"))
+            Assert.NotNull(item.Thumbnail)
             File.Delete(tree.Item("picture.png"))
             Assert.Null(ExplorerControls.Thumbnail.ExtractThumbNail(CShItem.GetCShItem(tree.Item("a.txt"))))
             File.Copy(tree.Item("a.txt"), tree.Item("text.png"))

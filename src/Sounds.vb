@@ -38,8 +38,8 @@ Public Class Sounds
         ' file must stay embedded under that name.
         strm = Assembly.GetExecutingAssembly.GetManifestResourceStream(GetType(Sounds), "clickerx.wav")
 
-        ReDim data(CType(strm.Length, Integer))
-        strm.Read(data, 0, Int(CType(strm.Length, Integer)))
+        ReDim data(CInt(strm.Length))
+        strm.Read(data, 0, CInt(strm.Length))
         strm.Close()
 
         'play the sound here

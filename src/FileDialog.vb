@@ -449,7 +449,7 @@ Friend Class FileDialog
 					btnOK.Enabled = False
 					Exit Sub
 				Else
-					m_selectedItems.SetValue(shItem, i)
+					m_selectedItems(i) = shItem
 					txtFileName.Text &= shItem.DisplayName & "; "
 				End If
 			Next
@@ -638,16 +638,16 @@ Friend Class FileDialog
 			If txtFileName.Text.IndexOf("\") < 0 And txtFileName.Text.IndexOf("/") < 0 Then
 				Dim S() As String = txtFileName.Text.Split(";"c)
 				For i As Integer = 0 To S.Length - 1
-					S.SetValue(CType(S.GetValue(i), String).Trim.ToLower, i)
+					S(i) = S(i).Trim.ToLower
 					Dim found As Boolean = False
 					For Each lvi As ExpListItem In browser.ExpListItems
-						If lvi.Text.ToLower = CType(S.GetValue(i), String) Then
+						If lvi.Text.ToLower = S(i) Then
 							lvi.Selected = True
 							found = True
 						End If
 					Next
 					If Not found Then
-						MessageBox.Show(Me, My.Resources.ControlStrings.FileNotFound & vbCrLf & CType(S.GetValue(i), String), "", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+						MessageBox.Show(Me, My.Resources.ControlStrings.FileNotFound & vbCrLf & S(i), "", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 						Exit Sub
 					End If
 				Next

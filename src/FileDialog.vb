@@ -152,18 +152,18 @@ Friend Class FileDialog
 
 			' When hidden files are not shown, Recent is disabled if its folder or any parent
 			' folder is hidden.
-			Dim B As Boolean = True
+			Dim recentShown As Boolean = True
 			Dim dir As New DirectoryInfo(CShItem.GetCShItem(CSIDL.RECENT).Path)
 
 			Do Until dir Is Nothing
 				If CShItem.GetCShItem(dir.FullName).IsHidden Then
-					B = False
+					recentShown = False
 					Exit Do
 				End If
 				dir = dir.Parent
 			Loop
 
-			If B = False Then
+			If recentShown = False Then
 				btnRecent.Enabled = False
 			Else
 				btnRecent.Enabled = True
@@ -222,16 +222,16 @@ Friend Class FileDialog
 
 		' X and Y are written by column position, so the order in which the columns are added
 		' must stay X then Y.
-		Dim D As New DataTable("Location")
+		Dim locationTable As New DataTable("Location")
 		Dim x As New DataColumn("X")
 		Dim y As New DataColumn("Y")
-		DS.Tables.Add(D)
-		D.Columns.Add(x)
-		D.Columns.Add(y)
-		Dim DR As DataRow = D.NewRow
+		DS.Tables.Add(locationTable)
+		locationTable.Columns.Add(x)
+		locationTable.Columns.Add(y)
+		Dim DR As DataRow = locationTable.NewRow
 		DR(0) = Left
 		DR(1) = Top
-		D.Rows.Add(DR)
+		locationTable.Rows.Add(DR)
 
 		Return DS
 
@@ -253,9 +253,9 @@ Friend Class FileDialog
 	''' Location table, which must hold at least one row.
 	''' </summary>
 	Friend Overridable Sub LoadState(ByVal xmlFile As String)
-		Dim S As Size = browser.LoadState(xmlFile)
-		Width = S.Width + 120
-		Height = S.Height + 108
+		Dim browserSize As Size = browser.LoadState(xmlFile)
+		Width = browserSize.Width + 120
+		Height = browserSize.Height + 108
 		Dim DS As New DataSet
 		DS.ReadXml(xmlFile)
 		Location = New Point(CType(DS.Tables("Location").Rows(0).Item("X"), Integer), CType(DS.Tables("Location").Rows(0).Item("Y"), Integer))
@@ -266,9 +266,9 @@ Friend Class FileDialog
 	End Sub
 
 	Friend Overridable Sub LoadState(ByVal savedState As DataSet, ByVal throwOnError As Boolean)
-		Dim S As Size = browser.LoadState(savedState, throwOnError)
-		Width = S.Width + 120
-		Height = S.Height + 108
+		Dim browserSize As Size = browser.LoadState(savedState, throwOnError)
+		Width = browserSize.Width + 120
+		Height = browserSize.Height + 108
 		Location = New Point(CType(savedState.Tables("Location").Rows(0).Item("X"), Integer), CType(savedState.Tables("Location").Rows(0).Item("Y"), Integer))
 	End Sub
 
@@ -277,9 +277,9 @@ Friend Class FileDialog
 	End Sub
 
 	Friend Overridable Sub LoadState(ByVal savedState As Microsoft.Win32.RegistryKey, ByVal throwOnError As Boolean)
-		Dim S As Size = browser.LoadState(savedState, throwOnError)
-		Width = S.Width + 120
-		Height = S.Height + 108
+		Dim browserSize As Size = browser.LoadState(savedState, throwOnError)
+		Width = browserSize.Width + 120
+		Height = browserSize.Height + 108
 
 		' A key without X or Y places the form at 0.
 		Location = New Point(CType(savedState.GetValue("X", 0), Integer), CType(savedState.GetValue("Y", 0), Integer))
@@ -413,12 +413,12 @@ Friend Class FileDialog
 		If Not browser.Multiselect Then
 			btnOK.Enabled = True
 
-			Dim LI As CShItem = browser.SelectedListItems.Item(0).CShItem
+			Dim selected As CShItem = browser.SelectedListItems.Item(0).CShItem
 
-			If Not LI.IsFolder Then
+			If Not selected.IsFolder Then
 				If m_type = DialogType.Save Then btnOK.Text = My.Resources.ControlStrings.Save
 				txtFileName.Text = browser.SelectedListItems.Item(0).Text
-				m_selectedItem = LI
+				m_selectedItem = selected
 			Else
 				If m_type = DialogType.Open Then
 					txtFileName.Text = ""
@@ -597,9 +597,9 @@ Friend Class FileDialog
 			If m_append Then
 				'Add the extension unless it was specifically typed in
 				If txtFileName.Text.LastIndexOf("."c) = -1 And Not IsNothing(cbFilter.SelectedValue) Then
-					Dim S As String = cbFilter.SelectedValue.ToString
-					S = S.Substring(S.LastIndexOf("."c) + 1).Trim
-					If S <> "*" Then m_fileName &= "." & S
+					Dim extension As String = cbFilter.SelectedValue.ToString
+					extension = extension.Substring(extension.LastIndexOf("."c) + 1).Trim
+					If extension <> "*" Then m_fileName &= "." & extension
 				End If
 			End If
 
@@ -636,18 +636,18 @@ Friend Class FileDialog
 			' Text without a slash is taken as file names to select, case-insensitively,
 			' before clicking OK. Text with a slash is taken as a folder to open.
 			If txtFileName.Text.IndexOf("\") < 0 And txtFileName.Text.IndexOf("/") < 0 Then
-				Dim S() As String = txtFileName.Text.Split(";"c)
-				For i As Integer = 0 To S.Length - 1
-					S(i) = S(i).Trim.ToLower
+				Dim names() As String = txtFileName.Text.Split(";"c)
+				For i As Integer = 0 To names.Length - 1
+					names(i) = names(i).Trim.ToLower
 					Dim found As Boolean = False
 					For Each lvi As ExpListItem In browser.ExpListItems
-						If lvi.Text.ToLower = S(i) Then
+						If lvi.Text.ToLower = names(i) Then
 							lvi.Selected = True
 							found = True
 						End If
 					Next
 					If Not found Then
-						MessageBox.Show(Me, My.Resources.ControlStrings.FileNotFound & vbCrLf & S(i), "", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+						MessageBox.Show(Me, My.Resources.ControlStrings.FileNotFound & vbCrLf & names(i), "", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 						Exit Sub
 					End If
 				Next
@@ -667,7 +667,7 @@ Friend Class FileDialog
 		End If
 	End Sub
 
-	Private Sub browser_OnFileActivate(ByVal sender As Object, ByVal e As ExpList.ExpListItemEventArgs) Handles browser.FileActivate
+	Private Sub browser_FileActivate(ByVal sender As Object, ByVal e As ExpList.ExpListItemEventArgs) Handles browser.FileActivate
 		btnOK.PerformClick()
 	End Sub
 

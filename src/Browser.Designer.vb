@@ -27,7 +27,7 @@ Partial Class Browser
         Me.btnBack = New FlatButton
         Me.btnFoward = New FlatButton
         Me.btnUpOne = New FlatButton
-        Me.Label1 = New System.Windows.Forms.Label
+        Me.lblSeparator = New System.Windows.Forms.Label
         Me.btnNew = New FlatButton
         Me.btnView = New FlatButton
         Me.viewMenu = New System.Windows.Forms.ContextMenuStrip(Me.components)
@@ -94,7 +94,7 @@ Partial Class Browser
         Me.pnlButtons.Controls.Add(Me.btnBack)
         Me.pnlButtons.Controls.Add(Me.btnFoward)
         Me.pnlButtons.Controls.Add(Me.btnUpOne)
-        Me.pnlButtons.Controls.Add(Me.Label1)
+        Me.pnlButtons.Controls.Add(Me.lblSeparator)
         Me.pnlButtons.Controls.Add(Me.btnNew)
         Me.pnlButtons.Controls.Add(Me.btnView)
         Me.pnlButtons.Dock = System.Windows.Forms.DockStyle.Right
@@ -131,14 +131,14 @@ Partial Class Browser
         Me.btnUpOne.Size = New System.Drawing.Size(23, 23)
         Me.btnUpOne.TabIndex = 2
         '
-        'Label1
+        'lblSeparator
         '
-        Me.Label1.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.Label1.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
-        Me.Label1.Location = New System.Drawing.Point(73, 2)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(2, 19)
-        Me.Label1.TabIndex = 3
+        Me.lblSeparator.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.lblSeparator.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        Me.lblSeparator.Location = New System.Drawing.Point(73, 2)
+        Me.lblSeparator.Name = "lblSeparator"
+        Me.lblSeparator.Size = New System.Drawing.Size(2, 19)
+        Me.lblSeparator.TabIndex = 3
         '
         'btnNew
         '
@@ -217,7 +217,7 @@ Partial Class Browser
     Friend WithEvents mnuTiles As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents pnlList As System.Windows.Forms.Panel
     Friend WithEvents tTip As System.Windows.Forms.ToolTip
-    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents lblSeparator As System.Windows.Forms.Label
     Friend WithEvents btnUpOne As FlatButton
     Friend WithEvents btnBack As FlatButton
     Friend WithEvents btnFoward As FlatButton

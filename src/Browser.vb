@@ -842,12 +842,12 @@ Public Class Browser
             Me.btnUpOne.Enabled = False
         End If
 
-        Dim cShitem As CShItem = Me.expCB.SelectedItem.CShItem
+        Dim folder As CShItem = Me.expCB.SelectedItem.CShItem
         ' New folders are not offered inside links, shell virtual folders whose path starts
         ' with "::", or SharePoint locations. Elsewhere the button follows AllowNewFolders.
-        If cShitem.IsLink Or _
-            cShitem.Path.StartsWith("::") Or _
-            cShitem.IsSharePoint Then
+        If folder.IsLink Or _
+            folder.Path.StartsWith("::") Or _
+            folder.IsSharePoint Then
             Me.btnNew.Enabled = False
         Else
             Me.btnNew.Enabled = Me.expLV.AllowNewFolders
@@ -1315,10 +1315,10 @@ Public Class Browser
             ' back afterwards, so the combo is reset without losing the startup folder. Both
             ' go to expCB directly, so the Browser's history lists are not cleared. The caller
             ' then receives 100 by 100.
-            Dim explorer As ExpTree.StartDir = Me.expCB.StartUpDirectory
+            Dim startUp As ExpTree.StartDir = Me.expCB.StartUpDirectory
 
             Me.expCB.RootDirectory = Me.expCB.RootDirectory
-            Me.expCB.StartUpDirectory = explorer
+            Me.expCB.StartUpDirectory = startUp
 
             'set the startup size to 100 by 100
             Return New System.Drawing.Size(100, 100)
@@ -1458,10 +1458,10 @@ Public Class Browser
 
             ' Same fallback as the DataSet version: StartUpDirectory is kept across the root
             ' reset, and the caller gets 100 by 100.
-            Dim explorer As ExpTree.StartDir = Me.expCB.StartUpDirectory
+            Dim startUp As ExpTree.StartDir = Me.expCB.StartUpDirectory
 
             Me.expCB.RootDirectory = Me.expCB.RootDirectory
-            Me.expCB.StartUpDirectory = explorer
+            Me.expCB.StartUpDirectory = startUp
 
             'set the startup size to 100 by 100
             Return New System.Drawing.Size(100, 100)

@@ -213,14 +213,14 @@ Public Class ExpListColumn
     End Select
   End Sub
 
-  Private Sub m_contextMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles contextMenuItem.Click
+  Private Sub contextMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles contextMenuItem.Click
     ' The new visibility is the opposite of the check mark, so the check mark must match Visible
     ' for a click to toggle it.
     Visible = Not contextMenuItem.Checked
     Sounds.Click()
   End Sub
 
-  Private Sub m_sortMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles sortMenuItem.Click
+  Private Sub sortMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles sortMenuItem.Click
     ' Set appropriate sort style
     If Me Is m_expList.SortColumn And _
         m_expList.SortOrder = SortOrder.Ascending Then

@@ -75,18 +75,18 @@ Friend Class ExpListComparer : Implements System.Collections.IComparer
           Throw New Exception("Invalid Date Format.")
         End Try
       Case ExpListColumnType.ControlPanelStatus
-        Dim status1 As Double
+        Dim statusDifference As Double
         Try
           ' Status text must parse as a number. If either value does not, the exception names both
           ' values.
-          status1 = CDbl(strX) - CDbl(strY)
+          statusDifference = CDbl(strX) - CDbl(strY)
         Catch ex As Exception
           Throw New Exception("Error comparing " & strX & " and " & strY & ".")
         End Try
         If m_sortOrder = SortOrder.Ascending Then
-          Return If(status1 >= 0, 1, -1)
+          Return If(statusDifference >= 0, 1, -1)
         Else
-          Return If(status1 >= 0, -1, 1)
+          Return If(statusDifference >= 0, -1, 1)
         End If
       Case Else
         If m_sortOrder = SortOrder.Ascending Then
@@ -104,44 +104,44 @@ Friend Class ExpListComparer : Implements System.Collections.IComparer
   ''' descending.
   ''' </summary>
   Private Function CompareMyComputer(ByVal itemX As CShItem, ByVal itemY As CShItem) As Integer
-    Dim xFolder, yFolder, diff As Integer
+    Dim xRank, yRank, diff As Integer
     If itemY.IsRemovable Then
-      yFolder = 3
+      yRank = 3
     ElseIf itemY.IsDisk Then
       If itemY.IsNetworkDrive Then
-        yFolder = 4
+        yRank = 4
       Else
-        yFolder = 2
+        yRank = 2
       End If
     ElseIf itemY.IsFolder Then
       If (itemY.TypeName = CShItem.strSystemFolder) Then
-        yFolder = 5
+        yRank = 5
       Else
-        yFolder = 1
+        yRank = 1
       End If
     Else
-      yFolder = 5
+      yRank = 5
     End If
 
     If itemX.IsRemovable Then
-      xFolder = 3
+      xRank = 3
     ElseIf itemX.IsDisk Then
       If itemX.IsNetworkDrive Then
-        xFolder = 4
+        xRank = 4
       Else
-        xFolder = 2
+        xRank = 2
       End If
     ElseIf itemX.IsFolder Then
       If (itemX.TypeName = CShItem.strSystemFolder) Then
-        xFolder = 5
+        xRank = 5
       Else
-        xFolder = 1
+        xRank = 1
       End If
     Else
-      xFolder = 5
+      xRank = 5
     End If
 
-    diff = xFolder - yFolder
+    diff = xRank - yRank
 
     Select Case m_sortOrder
       Case SortOrder.Ascending

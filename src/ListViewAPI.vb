@@ -89,7 +89,7 @@ Module ListViewAPI
   ''' </summary>
   Friend Const CLR_NONE As Integer = -1
 
-#Region "API Decarations"
+#Region "API Declarations"
   ' Send messages to a ListView
   Friend Declare Auto Function SendMessage Lib "User32.dll" Alias "SendMessage" _
     (ByVal hWnd As IntPtr, ByVal Msg As Integer, ByVal wParam As Integer, _

@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports ExplorerControls
 
-Public Class ListPart2Tests
+Public Class ListGroupsMenusAndEditingTests
 
     Private Shared Function GroupOf(ByVal tree As TestTree, ByVal name As String) As String
         Return tree.ListItem(name).Group.Name

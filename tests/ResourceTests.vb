@@ -1,7 +1,7 @@
 Imports System.Globalization
 Imports ExplorerControls
 
-Public Class BuildTests
+Public Class ResourceTests
 
     <Fact>
     Public Sub ClickPlaysThroughTheStandIn()
